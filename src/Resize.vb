@@ -108,7 +108,7 @@ Public Module Resize
 
         Dim result As Bitmap = New Bitmap(CType(newSize.Width, Integer), CType(newSize.Height, Integer))
 
-        result.SetResolution(oldBmap.HorizontalResolution, oldBmap.VerticalResolution)
+        If oldBmap.HorizontalResolution > 0 Then result.SetResolution(oldBmap.HorizontalResolution, oldBmap.VerticalResolution)
         Dim g As Graphics = Graphics.FromImage(result)
 
         g.InterpolationMode = Drawing.Drawing2D.InterpolationMode.HighQualityBicubic

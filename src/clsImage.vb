@@ -59,6 +59,7 @@ Public Class clsImage
         iTopMargin = topMargin
         iBottomMargin = bottomMargin
         iGutter = gutter
+        iResize = resizeImage
     End Sub
     
     ''' <summary>
@@ -92,6 +93,7 @@ Public Class clsImage
 
         Dim bMap As Bitmap = getBitmap(iImageFile, bmapSize)
         iPicBox.Image = bMap
+        Return bMap IsNot Nothing
     End Function
 
     ''' <summary>

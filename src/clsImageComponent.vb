@@ -17,6 +17,14 @@ Public Class clsImageComponent
         iBitMap = iParent.getBitmap(filePath, iImageSize)
     End Sub
 
+    Public Function setSize(ByVal width As Single, ByVal height As Single, ByVal x As Int32, ByVal y As Int32) As Single
+        'fit the image into its cell, keeping its aspect ratio
+        iCellSize = New SizeF(width, height)
+        iPosition = New PointF(x, y)
+        iImageSize = Resize.setImageSize(iBitMap, iCellSize)
+        Return iImageSize.Width
+    End Function
+
     Public Sub show()
         'calculate the position of the image to be displayed
         Dim x As Single = iPosition.X + (iCellSize.Width - iImageSize.Width) / 2
