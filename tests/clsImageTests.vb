@@ -1,5 +1,3 @@
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class clsImageTests
 
     ' A picture box on a form, since showCollection draws through iPicBox.Parent.
