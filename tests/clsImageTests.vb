@@ -77,9 +77,10 @@ Public Class clsImageTests
     <InlineData(9, "86,86 286,86 486,86 86,286 286,286 486,486", "186,86 86,186")>
     Public Sub showCollectionLaysOutTheGrid(count As Int32, painted As String, empty As String)
         Dim img As New clsImage(newPicBox(600, 600))
+        Dim file As String = newImageFile(100, 100, Imaging.ImageFormat.Bmp)
         Dim col As New Collection
         For i As Int32 = 1 To count
-            col.Add(newImageFile(100, 100, Imaging.ImageFormat.Bmp))
+            col.Add(file)
         Next
         Assert.True(img.showCollection(col))
 
