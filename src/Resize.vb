@@ -20,7 +20,9 @@ Public Module Resize
 
         ' Work goes to a temp file with the target's extension, so the JPEG/TIFF checks on it
         ' choose the encoder settings. savePath is only written after the loop.
-        Dim fNameOutput As Object = IO.Path.ChangeExtension(IO.Path.GetTempFileName, IO.Path.GetExtension(savePath))
+        Dim tempFile As String = IO.Path.GetTempFileName
+        Dim fNameOutput As Object = IO.Path.ChangeExtension(tempFile, IO.Path.GetExtension(savePath))
+        FileIO.FileSystem.DeleteFile(tempFile)
 
         ' Starting from 100, passes run at 100, 90 ... 20, so there are at most 9 passes. Quality
         ' 10 is never tried.
@@ -80,6 +82,8 @@ Public Module Resize
         ElseIf isTiff(savePath) Then
             Dim compress As Encoder = Encoder.Compression
             qualityAdjust.Param(0) = New EncoderParameter(compress, 2&)
+        Else
+            qualityAdjust = Nothing
         End If
 
         ' Copying the property items carries EXIF data, including the orientation flag, into the
@@ -88,11 +92,11 @@ Public Module Resize
             newBMap.SetPropertyItem(item)
         Next
 
-        ' The encoder follows the source file's extension, while the encoder parameters follow
-        ' savePath's extension.
-        newBMap.Save(savePath, getCodec(imageFile), qualityAdjust)
+        ' Both the encoder and its parameters follow savePath's extension.
+        newBMap.Save(savePath, getCodec(savePath), qualityAdjust)
 
 
+        oldImage.Dispose()
         oldImgDisplay.Dispose()
         newBMap.Dispose()
         Return FileIO.FileSystem.GetFileInfo(savePath).Length / 1024 / 1024
@@ -178,7 +182,8 @@ Public Module Resize
         Catch ex As Exception
             Return 0
         End Try
-        Return aspectRatio(bm)
+        getAspectRatio = aspectRatio(bm)
+        bm.Dispose()
     End Function
 
     Friend Function aspectRatio(bitmap As Bitmap) As Single
@@ -199,7 +204,7 @@ Public Module Resize
     ''' Returns Nothing when none matches.
     ''' </summary>
     Friend Function getCodec(imageFile As String) As Imaging.ImageCodecInfo
-        Dim fileType As String = Path.GetExtension(imageFile).ToLower
+        Dim fileType As String = Path.GetExtension(imageFile).ToLower.TrimStart("."c)
 
         If isJpeg(imageFile) Then fileType = "jpeg"
         If isTiff(imageFile) Then fileType = "tiff"

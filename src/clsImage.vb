@@ -106,7 +106,7 @@ Public Class clsImage
 
         If Not FileIO.FileSystem.FileExists(imgfile) Then Return Nothing
 
-        Dim FS As IO.FileStream
+        Dim FS As IO.FileStream = Nothing
         Dim oldImgDisplay As Bitmap
         Try
             FS = New IO.FileStream(imgfile, IO.FileMode.Open, IO.FileAccess.Read)
@@ -122,17 +122,22 @@ Public Class clsImage
                 End If
             Next
 
-            FS.Close()
             oldImgDisplay = New Bitmap(oldImage)
 
         Catch ex As Exception
             MsgBox("Error displaying " + imgfile + vbCr + ex.Message)
             Return Nothing
+        Finally
+            ' The stream stays open until the copy above: the image is read from it lazily.
+            If oldImage IsNot Nothing Then oldImage.Dispose()
+            If FS IsNot Nothing Then FS.Close()
         End Try
 
         iPicBox.SizeMode = PictureBoxSizeMode.CenterImage
 
         Dim newBMap As Bitmap
+        ' A 90 or 270 degree turn below swaps the sides, so the fit uses the swapped box.
+        If orientation = 6 Or orientation = 8 Then newBMsize = New SizeF(newBMsize.Height, newBMsize.Width)
         If newBMsize.IsEmpty Then
             ' The bitmap is copied even when not resizing, so the source bitmap can be disposed
             ' below.

@@ -55,7 +55,11 @@ Public Class mainForm
         ' ... and show them both       
         With ICMon
             .imageFile = imageFile
-            .show(True)
+            ' A file that cannot be read has been reported by show: pick another.
+            If Not .show(True) Then
+                Me.Cursor = Cursors.Default
+                Return showImage()
+            End If
             ' Both copies load the same file, so one ratio serves both. A 6000 x 4000 image gives
             ' 1.5, and the panels are stacked.
             aspectRatio = .picBox.Image.Width / .picBox.Image.Height
@@ -99,7 +103,7 @@ Public Class mainForm
         Else  ' portrait
             Me.Height = My.Computer.Screen.WorkingArea.Height
             pnlICMon.Height = Me.ClientRectangle.Height
-            pnlICMon.Width = (picICMon.Height / aspectRatio + marginTop + marginBottom) / 2
+            pnlICMon.Width = picICMon.Height * aspectRatio + marginSide * 2
             pnlICMoff.Top = 0
             pnlICMoff.Left = pnlICMon.Width
             Me.Width = pnlICMon.Width * 2 + 5

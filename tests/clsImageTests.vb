@@ -48,6 +48,33 @@ Public Class clsImageTests
     End Sub
 
     <Fact>
+    Public Sub portraitPanelIsAsWideAsTheFittedImage()
+        Dim form As New mainForm
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        ' What mainForm_Load and showImage set, without the file dialog.
+        GetType(mainForm).GetField("ICMon", flags).SetValue(form, New clsImage(form.picICMon))
+        GetType(mainForm).GetField("ICMoff", flags).SetValue(form, New clsImage(form.picICMoff))
+        GetType(mainForm).GetField("marginSide", flags).SetValue(form, form.picICMon.Left)
+        GetType(mainForm).GetField("aspectRatio", flags).SetValue(form, 0.5F)
+        GetType(mainForm).GetMethod("resizeForm", flags).Invoke(form, Nothing)
+
+        Assert.InRange(form.pnlICMon.Width - 2 * form.picICMon.Left - form.picICMon.Height / 2, -1, 1)
+    End Sub
+
+    <Fact>
+    Public Sub resizeImageToLimitWritesTheTargetsFormat()
+        ' A 1000 x 1000 BMP holds about 4 MB, over the 1 MB limit.
+        Dim source As String = newImageFile(1000, 1000, Imaging.ImageFormat.Bmp)
+        For Each format As Imaging.ImageFormat In {Imaging.ImageFormat.Jpeg, Imaging.ImageFormat.Png}
+            Dim target As String = IO.Path.GetTempFileName() + "." + format.ToString()
+            Assert.InRange(Resize.resizeImageToLimit(source, target, SizeF.Empty, 1), 0.000001F, 1.0F)
+            Using saved As Image = Image.FromFile(target)
+                Assert.Equal(format, saved.RawFormat)
+            End Using
+        Next
+    End Sub
+
+    <Fact>
     Public Sub showReturnsFalseForAMissingFile()
         Dim img As New clsImage(newPicBox(300, 300))
         Assert.False(img.show(IO.Path.Combine(IO.Path.GetTempPath(), "missing.jpg")))
