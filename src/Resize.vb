@@ -21,23 +21,23 @@ Public Module Resize
         ' Work goes to a temp file with the target's extension, so the JPEG/TIFF checks on it
         ' choose the encoder settings. savePath is only written after the loop.
         Dim tempFile As String = IO.Path.GetTempFileName
-        Dim fNameOutput As Object = IO.Path.ChangeExtension(tempFile, IO.Path.GetExtension(savePath))
+        Dim fNameOutput As String = IO.Path.ChangeExtension(tempFile, IO.Path.GetExtension(savePath))
         FileIO.FileSystem.DeleteFile(tempFile)
 
         ' Starting from 100, passes run at 100, 90 ... 20, so there are at most 9 passes. Quality
         ' 10 is never tried.
         Do While (quality > 10 And szMb > limit)
 
-            If FileIO.FileSystem.FileExists(CStr(fNameOutput)) Then FileIO.FileSystem.DeleteFile(CStr(fNameOutput), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+            If FileIO.FileSystem.FileExists(fNameOutput) Then FileIO.FileSystem.DeleteFile(fNameOutput, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
             ' Each pass re-encodes the original file rather than the last output, so losses do not
             ' stack up.
-            szMb = convertImageFile(imageFile, CStr(fNameOutput), newImageSize, quality)
+            szMb = convertImageFile(imageFile, fNameOutput, newImageSize, quality)
 
             quality -= 10
         Loop
 
-        FileIO.FileSystem.CopyFile(CStr(fNameOutput), savePath, True)
-        FileIO.FileSystem.DeleteFile(CStr(fNameOutput), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+        FileIO.FileSystem.CopyFile(fNameOutput, savePath, True)
+        FileIO.FileSystem.DeleteFile(fNameOutput, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
 
         Return szMb
 
@@ -77,11 +77,9 @@ Public Module Resize
 
         Dim qualityAdjust As New Imaging.EncoderParameters(1)
         If isJpeg(savePath) Then
-            Dim quality1 As Encoder = Encoder.Quality
-            qualityAdjust.Param(0) = New EncoderParameter(quality1, CLng(quality))
+            qualityAdjust.Param(0) = New EncoderParameter(Encoder.Quality, CLng(quality))
         ElseIf isTiff(savePath) Then
-            Dim compress As Encoder = Encoder.Compression
-            qualityAdjust.Param(0) = New EncoderParameter(compress, 2&)
+            qualityAdjust.Param(0) = New EncoderParameter(Encoder.Compression, CLng(EncoderValue.CompressionLZW))
         Else
             qualityAdjust = Nothing
         End If
@@ -135,15 +133,11 @@ Public Module Resize
 
         ThumbBitMap.SetResolution(72, 72)
         Dim g As Graphics = Graphics.FromImage(ThumbBitMap)
-        Dim x As Int32
-        Dim y As Int32
         If aspectRatio(FullSizedBitmap) > 1 Then
             'landscape
             g.DrawImage(FullSizedBitmap, 0, CType((thumbSize - thumbSize / aspectRatio(FullSizedBitmap)) / 2, Single), thumbSize, CType(thumbSize / aspectRatio(FullSizedBitmap), Single))
 
         Else
-            x = CType((thumbSize - thumbSize * aspectRatio(FullSizedBitmap)) / 2, Int32)
-            y = 0
             ' Portrait example: thumbSize 100 with ratio 0.75 draws 75x100 at x = 12.5. Landscape
             ' with ratio 2 draws 100x50 at y = 25.
             g.DrawImage(FullSizedBitmap, CType((thumbSize - thumbSize * aspectRatio(FullSizedBitmap)) / 2, Single), 0, CType(thumbSize * aspectRatio(FullSizedBitmap), Single), thumbSize)
