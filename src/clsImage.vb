@@ -117,7 +117,7 @@ Public Class clsImage
                 ' &H112 is the EXIF Orientation tag. Only the first byte of its value is read,
                 ' since the values handled are 3, 6 and 8.
                 If item.Id = &H112 Then
-                    orientation = CInt(item.Value(0))
+                    orientation = item.Value(0)
                     Exit For
                 End If
             Next
@@ -172,8 +172,8 @@ Public Class clsImage
         If col.Count = 1 Then Return show(col(1))
 
         'create bitmap to hold all images
-        Dim aMargin As SizeF = New SizeF(iPicBox.Width - iLeftMargin - iRightMargin, iPicBox.Height - iTopMargin - iBottomMargin)
-        iPicBox.Image = New Bitmap(CType(aMargin.Width, Int32), CType(aMargin.Height, Int32), iPicBox.Parent.CreateGraphics())
+        Dim gridSize As SizeF = New SizeF(iPicBox.Width - iLeftMargin - iRightMargin, iPicBox.Height - iTopMargin - iBottomMargin)
+        iPicBox.Image = New Bitmap(CType(gridSize.Width, Int32), CType(gridSize.Height, Int32), iPicBox.Parent.CreateGraphics())
 
         For i As Int32 = 1 To col.Count
             Dim cIMG As New clsImageComponent(Me, CStr(col(i)))
@@ -187,55 +187,55 @@ Public Class clsImage
             Case 2, 3   '1 row
                 ' Width per image after gutters. Example: width 1000, gutter 40 and 3 images give
                 ' (1000 - 80) / 3, about 307.
-                Dim divisor As Int32 = CInt((aMargin.Width - iGutter * (imgCol.Count - 1)) / imgCol.Count)
-                Dim imageWidth As Int32
+                Dim cellWidth As Int32 = CInt((gridSize.Width - iGutter * (imgCol.Count - 1)) / imgCol.Count)
+                Dim rowWidth As Int32
 
                 'get total width of all images at 40% of full height
                 For Each cImg As clsImageComponent In imgCol
                     ' This pass only measures: the summed results give the row's width at 40%
                     ' height.
-                    imageWidth += cImg.setSize(divisor, CSng(aMargin.Height * 0.4), 0, 0)
+                    rowWidth += cImg.setSize(cellWidth, CSng(gridSize.Height * 0.4), 0, 0)
                 Next
 
                 'scale to fit total width
                 For Each cimg As clsImageComponent In imgCol
                     ' Leftover width is shared equally. Example: 920 available, 620 measured and 3
                     ' images give each image 100 more.
-                    cimg.setSize(CSng(cimg.imageSize.Width + (aMargin.Width - iGutter * (imgCol.Count - 1) - imageWidth) / imgCol.Count), CSng(aMargin.Height), x, 0)
+                    cimg.setSize(cimg.imageSize.Width + (gridSize.Width - iGutter * (imgCol.Count - 1) - rowWidth) / imgCol.Count, gridSize.Height, x, 0)
                     x = CInt(x + cimg.imageSize.Width + iGutter)
                 Next
 
             Case 4          '2 rows of 2
                 For Each cImg As clsImageComponent In imgCol
-                    cImg.setSize(CSng(aMargin.Width - iGutter) / 2, CSng(aMargin.Height - iGutter) / 2, x, y)
-                    x = CInt(x + (aMargin.Width / 2))
+                    cImg.setSize((gridSize.Width - iGutter) / 2, (gridSize.Height - iGutter) / 2, x, y)
+                    x = CInt(x + (gridSize.Width / 2))
 
                     ' With width 800, x becomes 400 after the first image (200 < 400, no wrap) and
                     ' 800 after the second (400 >= 400, wrap to row 2).
-                    If (x / 2) >= CInt(aMargin.Width / 2) Then
+                    If (x / 2) >= CInt(gridSize.Width / 2) Then
                         x = 0
-                        y = CInt(aMargin.Height / 2)
+                        y = CInt(gridSize.Height / 2)
                     End If
                 Next
 
             Case 5          '3 
                 ' Five images form the dice-five pattern on a 3x3 grid: four corners plus the
                 ' centre.
-                imgCol(1).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, 0, 0)
-                imgCol(2).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, aMargin.Width * 2 / 3, 0)
-                imgCol(3).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, aMargin.Width / 3, aMargin.Height / 3)
-                imgCol(4).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, 0, aMargin.Height * 2 / 3)
-                imgCol(5).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, aMargin.Width * 2 / 3, aMargin.Height * 2 / 3)
+                imgCol(1).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, 0, 0)
+                imgCol(2).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, gridSize.Width * 2 / 3, 0)
+                imgCol(3).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, gridSize.Width / 3, gridSize.Height / 3)
+                imgCol(4).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, 0, gridSize.Height * 2 / 3)
+                imgCol(5).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, gridSize.Width * 2 / 3, gridSize.Height * 2 / 3)
 
             Case 6          '2 rows of 3
                 For Each cImg As clsImageComponent In imgCol
-                    cImg.setSize(CSng(aMargin.Width - iGutter * 2) / 3, CSng(aMargin.Height - iGutter) / 2, x, y)
-                    x = CInt(x + (aMargin.Width / 3))
+                    cImg.setSize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter) / 2, x, y)
+                    x = CInt(x + (gridSize.Width / 3))
                     ' The -1 allows for rounding. With width 1000, x steps 333, 666, 999, and 999
                     ' >= 999 wraps; comparing against 1000 would not.
-                    If x >= aMargin.Width - 1 Then
+                    If x >= gridSize.Width - 1 Then
                         x = 0
-                        y = CInt(aMargin.Height / 2)
+                        y = CInt(gridSize.Height / 2)
                     End If
                 Next
 
@@ -243,46 +243,46 @@ Public Class clsImage
             Case 7
                 'row 1
                 For i As Int32 = 1 To 3
-                    imgCol(i).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, x, 0)
-                    x = CInt(x + (aMargin.Width / 3))
+                    imgCol(i).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, x, 0)
+                    x = CInt(x + (gridSize.Width / 3))
                 Next
 
                 '1x2x1
-                imgCol(4).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, aMargin.Width / 3, aMargin.Height / 3)
+                imgCol(4).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, gridSize.Width / 3, gridSize.Height / 3)
 
                 x = 0
                 'row 3
                 For i As Int32 = 5 To 7
-                    imgCol(i).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, x, aMargin.Height * 2 / 3)
-                    x = CInt(x + (aMargin.Width / 3))
+                    imgCol(i).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, x, gridSize.Height * 2 / 3)
+                    x = CInt(x + (gridSize.Width / 3))
                 Next
 
             ' Eight images form rows of 3, 2 (left and right) and 3, leaving the centre empty.
             Case 8
                 'row 1
                 For i As Int32 = 1 To 3
-                    imgCol(i).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, x, 0)
-                    x = CInt(x + (aMargin.Width / 3))
+                    imgCol(i).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, x, 0)
+                    x = CInt(x + (gridSize.Width / 3))
                 Next
 
                 '1x2x1
-                imgCol(4).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, 0, aMargin.Height / 3)
-                imgCol(5).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, aMargin.Width * 2 / 3, aMargin.Height / 3)
+                imgCol(4).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, 0, gridSize.Height / 3)
+                imgCol(5).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, gridSize.Width * 2 / 3, gridSize.Height / 3)
 
                 x = 0
                 'row 3
                 For i As Int32 = 6 To 8
-                    imgCol(i).setsize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, x, aMargin.Height * 2 / 3)
-                    x = CInt(x + (aMargin.Width / 3))
+                    imgCol(i).setsize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, x, gridSize.Height * 2 / 3)
+                    x = CInt(x + (gridSize.Width / 3))
                 Next
 
             Case 9
                 For Each cImg As clsImageComponent In imgCol
-                    cImg.setSize((aMargin.Width - iGutter * 2) / 3, (aMargin.Height - iGutter * 2) / 3, x, y)
-                    x = CInt(x + (aMargin.Width / 3))
-                    If x >= aMargin.Width - 1 Then
+                    cImg.setSize((gridSize.Width - iGutter * 2) / 3, (gridSize.Height - iGutter * 2) / 3, x, y)
+                    x = CInt(x + (gridSize.Width / 3))
+                    If x >= gridSize.Width - 1 Then
                         x = 0
-                        y = CInt(y + aMargin.Height / 3)
+                        y = CInt(y + gridSize.Height / 3)
                     End If
                 Next
 
