@@ -40,7 +40,7 @@ Public Class mainForm
         Dim fileChooser As New OpenFileDialog
 
         With fileChooser
-            .InitialDirectory() = My.Application.Info.DirectoryPath
+            .InitialDirectory = My.Application.Info.DirectoryPath
             .Filter = "image files|*.jpg;*.tiff;*.bmp;*.jpeg;*.tif"
             If .ShowDialog() = Windows.Forms.DialogResult.Cancel Then
                 Return False
